@@ -282,7 +282,7 @@ Partial Public Class Interview
 
         Dim id As String = e.Data
 
-        Dim rc As cParticipantRiskCode = _presenter.GetRiskCodeById(id)
+        Dim rc As cParticipantRiskCode = _presenter.RiskCode(id)
 
         If rc IsNot Nothing Then
             e.NewData = id + " - " + rc.Name
@@ -298,7 +298,7 @@ Partial Public Class Interview
     Private Sub OnTextRequested(ByVal sender As Object, ByVal e As EventArgs(Of Dictionary(Of String, RiskData))) Handles pnlMain.TextsRequested
         Dim partype As cParticipantType = CurrentParticipant.CurrentParticipantType
         For Each key As String In e.Data.Keys
-            Dim rc As cParticipantRiskCode = _presenter.GetRiskCodeById(key)
+            Dim rc As cParticipantRiskCode = _presenter.RiskCode(key)
             If rc IsNot Nothing Then
 
                 e.Data(key).Text = key + " - " + rc.Name

@@ -25,7 +25,7 @@ Partial Public Class Interview
         EnableChangeInfoButton()
     End Sub
 
-    Private Sub InfInterview_EnableChangeInfoButton() Implements IInterviewView.EnableChangeInfoButton
+    Private Sub EnableChangeInfoButton() Implements IInterviewView.EnableChangeInfoButton
         ' The button is enabled only when the view's edit flag and the edit right are both set.
         btnInfChangeInfo.Enabled = _enablededit AndAlso _canEdit
     End Sub
