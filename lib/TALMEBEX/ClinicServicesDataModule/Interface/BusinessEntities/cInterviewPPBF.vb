@@ -34,6 +34,7 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
         Public Property DrinksPerWeekNowNr As Integer?
         Public Property DrinksPerDayNowNr As Integer?
         Public Property BingeDrinkingIn As Boolean?
+        Public Property BFPCInterestIn As Boolean?
 
         Public ReadOnly Property cPPBFInterviewRiskList As New ClientList(Of cPPBFInterviewRisk)
         <XmlIgnore()>

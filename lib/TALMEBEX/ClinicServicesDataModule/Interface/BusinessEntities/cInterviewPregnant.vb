@@ -41,6 +41,14 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
         Public Property BFPreparationTextbox3 As String
         Public Property DrinksPerWeekBeforeNr As Integer?
         Public Property DrinksPerWeekNowNr As Integer?
+        Public Property BFPCInterestIn As Boolean?
+
+        ''' <summary>
+        ''' PRAMS answers, asked while the PRAMS display parameter allows it.
+        ''' </summary>
+        Public Property PregnancyFeelingCd As String
+        Public Property PregnancyPlannedCd As String
+        Public Property VitaminBeforePregnantCd As String
 
         Public ReadOnly Property cPregnantInterviewRiskList As New ClientList(Of cPregnantInterviewRisk)
         <XmlIgnore()>
