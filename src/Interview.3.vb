@@ -183,12 +183,12 @@ Partial Public Class Interview
         pnlMain.PramsDisplay = Me._presenter.PRAMSDisplay
         pnlMain.Risk335 = _presenter("335").ID
 
-        ' Setting a Type first drops the old list. DataMember is set once DataSource is
-        ' bsParticipant, whose items resolve "InterviewList", so bsInterview follows the current
-        ' participant's interview list.
-        Me.bsInterview.DataSource = GetType(cParticipant)
-        Me.bsInterview.DataSource = Me.bsParticipant
+        ' Clearing DataSource first lets DataMember be set without a schema to resolve it
+        ' against. Swapping DataSource to bsParticipant keeps that member, so bsInterview follows
+        ' the current participant's interview list.
+        Me.bsInterview.DataSource = Nothing
         Me.bsInterview.DataMember = "InterviewList"
+        Me.bsInterview.DataSource = Me.bsParticipant
         Me.baseNavigatorUserControl.DisplayMember = "RecordDtString"
         Me.baseNavigatorUserControl.ValueMember = "RecordId"
         Me.baseNavigatorUserControl.EnableNavigation = True

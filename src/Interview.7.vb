@@ -547,6 +547,9 @@ Partial Public Class Interview
             ' participant change.
             lblHealthPermission.Text = String.Format("Do you give WIC permission to share {0}'s WIC information with this health care provider?", CurrentParticipant.FirstName)
         End If
+        ' The new participant's interviews may take another question file, so the panel is bound
+        ' again on the current summary.
+        SetBindingSource(CStr(Me.btnCurrentsummary.Tag), True)
         ' Provider bindings are rebuilt for the new current interview, or cleared when there is
         ' none.
         SetHealthCareProviders()
