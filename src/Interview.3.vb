@@ -183,6 +183,9 @@ Partial Public Class Interview
         pnlMain.PramsDisplay = Me._presenter.PRAMSDisplay
         pnlMain.Risk335 = _presenter("335").ID
 
+        ' Position changes while the list is swapped are not handled: Mono reports them before
+        ' the new list has a current record. BindData sets the flag again at the end.
+        _bdataBind = False
         ' Clearing DataSource first lets DataMember be set without a schema to resolve it
         ' against. Swapping DataSource to bsParticipant keeps that member, so bsInterview follows
         ' the current participant's interview list.

@@ -82,4 +82,154 @@ Public Class InterviewJobTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub EditingClearsDependentAnswersAndValidatesEachChange()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Maria")
+            ModuleHarness.Click(screen, ">")
+            ModuleHarness.Click(screen, "Edit")
+            Dim pregnant As cInterviewPregnant = harness.Participant("Maria").cInterviewPregnantList(0)
+            pregnant.PreviousPregnancyNr = 2
+            ModuleHarness.Click(screen, "btnHealthMedical")
+            ModuleHarness.Find(Of YesNoType)(screen, "FirstPregnancyIn").NullableValue = True
+            Application.DoEvents()
+            Assert.False(ModuleHarness.Find(Of TextBox)(screen, "PreviousPregnancyNr").Enabled)
+            Assert.Null(pregnant.PreviousPregnancyNr)
+            ModuleHarness.Click(screen, "btnLifeStyle")
+            ModuleHarness.Find(Of TextBox)(screen, "DrinksPerWeekNowNr").Text = "5"
+            Application.DoEvents()
+            Assert.Equal(5, pregnant.DrinksPerWeekNowNr)
+            Assert.False(ModuleHarness.Find(Of RecordNavigator)(screen).EnableNavigation)
+            Assert.Contains("Drinks per week (current) are more than 3; record the reason.", ModuleHarness.Find(Of ListBox)(screen).Items.Cast(Of String)())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TickingTheMultifetalRiskMarksThePregnancy()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Maria")
+            ModuleHarness.Click(screen, "Add")
+            ModuleHarness.Click(screen, "btnbfHealthMedical")
+            ModuleHarness.Find(Of YesNoType)(screen, "ComplicationsIn").NullableValue = True
+            Application.DoEvents()
+            Dim risk335 As ToggleCheckBox = ModuleHarness.Find(Of EvaluationPanel)(screen).RiskCheckBoxes.Values.SelectMany(Function(l) l).First(Function(b) b.Text.StartsWith("335"))
+            Dim shown As List(Of String) = ModuleHarness.Answer(DialogResult.OK, Sub() risk335.Checked = True)
+            Assert.Equal({"Interview: The pregnancy is now marked as multifetal."}, shown)
+            Dim maria As cParticipant = harness.Participant("Maria")
+            Assert.True(maria.LatestPregnancyRecord.MultifetalIn)
+            Assert.Contains(maria.cInterviewPPBFList.Single(Function(i) i.isNew).cPPBFInterviewRiskList, Function(r) r.PRC_ID = CType(risk335.Tag, Guid))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AnInfantNoLongerBreastfedTerminatesTheMotherWhenAsked()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Lily")
+            ModuleHarness.Click(screen, "Add")
+            ModuleHarness.Answer(DialogResult.Yes, Sub() ModuleHarness.Click(screen, "btnInfChangeInfo"))
+            ModuleHarness.Click(screen, "btnInfNutPractice")
+            Dim action As WICComboBox = ModuleHarness.Find(Of WICComboBox)(screen, "BFActionCd")
+            Dim shown As List(Of String) = ModuleHarness.Answer(DialogResult.Yes, Sub() action.NullableValue = "TERM")
+            Assert.Single(shown)
+            Assert.Contains("Terminate the mother", shown(0))
+            Dim maria As cParticipant = harness.Participant("Maria")
+            Assert.Equal("T", maria.cParticipantStatusList(0).StatusCd)
+            Assert.True(maria.cCertificationTerminationList(0).isNew)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChangeBFInfoSwitchesTheInfantInterviewCategory()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Lily")
+            ModuleHarness.Click(screen, "Add")
+            Dim added As cInterviewInfant = harness.Participant("Lily").cInterviewInfantList.Single(Function(i) i.isNew)
+            Assert.Equal("B", added.CategoryType)
+            ModuleHarness.Answer(DialogResult.No, Sub() ModuleHarness.Click(screen, "btnInfChangeInfo"))
+            Assert.Equal("B", added.CategoryType)
+            ModuleHarness.Answer(DialogResult.Yes, Sub() ModuleHarness.Click(screen, "btnInfChangeInfo"))
+            Assert.Equal("N", added.CategoryType)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveIsRefusedWhileErrorsStandAndThenWritesTheFamily()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Maria")
+            ModuleHarness.Click(screen, ">")
+            ModuleHarness.Click(screen, "Edit")
+            ModuleHarness.Click(screen, "btnLifeStyle")
+            Dim drinks As TextBox = ModuleHarness.Find(Of TextBox)(screen, "DrinksPerWeekNowNr")
+            drinks.Text = "5"
+            Application.DoEvents()
+            Dim shown As List(Of String) = ModuleHarness.Answer(DialogResult.OK, Sub() harness.Fire(EventTopicNames.Save))
+            Assert.Single(shown)
+            Assert.False(drinks.ReadOnly)
+            drinks.Text = "2"
+            Application.DoEvents()
+            Assert.Empty(ModuleHarness.Answer(DialogResult.OK, Sub() harness.Fire(EventTopicNames.Save)))
+            Assert.True(ModuleHarness.Find(Of TextBox)(screen, "DrinksPerWeekNowNr").ReadOnly)
+            Dim saved As New StandInServices.FamilyDataService(IO.Path.Combine(harness.DataFolder, "family.xml"))
+            Assert.Equal(2, saved.BenefitFamily.AllParticipants(1).cInterviewPregnantList(0).DrinksPerWeekNowNr)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletingAnInterviewAsksFirst()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Lily")
+            Dim lily As cParticipant = harness.Participant("Lily")
+            ModuleHarness.Click(screen, ">")
+            ModuleHarness.Answer(DialogResult.No, Sub() ModuleHarness.Click(screen, "Delete"))
+            Assert.Equal(2, lily.cInterviewInfantList.Count)
+            ModuleHarness.Answer(DialogResult.Yes, Sub() ModuleHarness.Click(screen, "Delete"))
+            Assert.Equal(1, lily.cInterviewInfantList.Count)
+            Assert.Single(lily.cInterviewInfantDeletedList)
+            Assert.Equal(1, ModuleHarness.Find(Of RecordNavigator)(screen).BindingSource.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosingTurnsNewInfantInterviewsIntoBreastfeedingRecords()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Lily")
+            ModuleHarness.Click(screen, "Add")
+            Dim lily As cParticipant = harness.Participant("Lily")
+            Dim added As cInterviewInfant = lily.cInterviewInfantList.Single(Function(i) i.isNew)
+            harness.Fire(EventTopicNames.Close)
+            Assert.Empty(harness.Workspace.Controls)
+            Assert.Contains(lily.cBreastfeedingList, Function(bf) bf.ID = added.ID AndAlso bf.BFActionCd = added.BFActionCd)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheHIEPickFillsTheHealthCareProvider()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Ana")
+            Dim interview As cInterviewPregnant = harness.Participant("Ana").cInterviewPregnantList(0)
+            interview.HealthCareProvider = Nothing
+            interview.NoHCPIn = True
+            ModuleHarness.Answer(DialogResult.OK, Sub() ModuleHarness.Click(screen, "HIE"))
+            Assert.Equal("Dr. Helen Park", interview.HealthCareProvider)
+            Assert.False(interview.NoHCPIn)
+            Assert.Equal("Dr. Helen Park", ModuleHarness.Find(Of TextBox)(screen, "txtHealthCareProvider").Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheFamilyTopicsRebindTheScreen()
+        Using harness As New ModuleHarness()
+            Dim screen As Screen = harness.Open("Ana")
+            Dim picker As ComboBox = ModuleHarness.Find(Of PrimaryNavigator)(screen).Controls.OfType(Of ComboBox)().First()
+            harness.Participant("Noah").cParticipantStatusList.Insert(0, New cParticipantStatus(True) With {.StatusCd = "T", .StatusReasonCd = "DECD", .EffectiveDt = Date.Today})
+            harness.Fire(EventTopicNames.ShowOverAgeAndDeceased, New Infrastructure.Interface.EventArgs(Of Boolean)(False))
+            Assert.Equal(5, picker.Items.Count)
+            harness.Fire(EventTopicNames.ShowOverAgeAndDeceased, New Infrastructure.Interface.EventArgs(Of Boolean)(True))
+            Assert.Equal(6, picker.Items.Count)
+            harness.Participant("Ana").cInterviewPregnantList.Add(New cInterviewPregnant(True, harness.Participant("Ana").ID) With {.RecordedDt = New DateTimeOffset(2026, 12, 1, 9, 0, 0, TimeSpan.Zero)})
+            harness.Fire(EventTopicNames.FamilyRefreshed)
+            Assert.Equal(2, ModuleHarness.Find(Of RecordNavigator)(screen).BindingSource.Count)
+        End Using
+    End Sub
+
 End Class

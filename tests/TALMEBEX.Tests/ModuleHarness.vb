@@ -77,11 +77,11 @@ Public NotInheritable Class ModuleHarness
     End Function
 
     ''' <summary>
-    ''' Clicks a button by name, or by its text on the record navigator.
+    ''' Clicks a button by name, or by its text on the record navigator or in the header.
     ''' </summary>
     Public Shared Sub Click(ByVal screen As Screen, ByVal nameOrText As String)
         Dim button As Button = Find(Of Button)(screen, nameOrText)
-        If button Is Nothing Then button = Find(Of RecordNavigator)(screen).Controls.OfType(Of Button)().First(Function(b) b.Text = nameOrText)
+        If button Is Nothing Then button = Find(Of RecordNavigator)(screen).Controls.Cast(Of Control).Concat(Find(Of PrimaryNavigator)(screen).Parent.Controls.Cast(Of Control)).OfType(Of Button)().First(Function(b) b.Text = nameOrText)
         button.PerformClick()
         Application.DoEvents()
     End Sub

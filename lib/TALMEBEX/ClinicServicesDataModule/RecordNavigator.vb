@@ -14,7 +14,6 @@ Namespace ClinicServicesDataModule
 
         Private WithEvents _bindingSource As BindingSource
         Private _displayMember As String
-        Private _valueMember As String
         Private _enableNavigation As Boolean = True
         Private _canAdd As Boolean = True
         Private _canEdit As Boolean = True
@@ -78,15 +77,10 @@ Namespace ClinicServicesDataModule
             End Set
         End Property
 
+        ''' <summary>
+        ''' The records' key member; the combo lists the DisplayMember texts.
+        ''' </summary>
         Public Property ValueMember As String
-            Get
-                Return Me._valueMember
-            End Get
-            Set(ByVal value As String)
-                Me._valueMember = value
-                Me.RefreshItems()
-            End Set
-        End Property
 
         Public Property NavigatorLabelText As String
             Get
@@ -212,18 +206,19 @@ Namespace ClinicServicesDataModule
         End Sub
 
         ''' <summary>
-        ''' Lists the records' dates in the combo over the binding source's list, with its own
-        ''' position, and selects the current record. A list that is itself a binding source (while
-        ''' a screen re-chains its sources) is not listed: the combo would move that source.
+        ''' Lists the records' dates (their DisplayMember) in the combo and selects the current
+        ''' record. The combo holds the texts only: bound to the list it would keep a position of its
+        ''' own, which Mono reads past the end when a record is removed. A list that is itself a
+        ''' binding source (while a screen re-chains its sources) is not listed.
         ''' </summary>
         Private Sub RefreshItems()
             Me._refreshing = True
             Try
-                Me.cboNavigator.DataSource = Nothing
+                Me.cboNavigator.Items.Clear()
                 If Me._bindingSource Is Nothing OrElse TypeOf Me._bindingSource.List Is ICurrencyManagerProvider Then Return
-                Me.cboNavigator.DisplayMember = If(Me._displayMember, String.Empty)
-                Me.cboNavigator.ValueMember = If(Me._valueMember, String.Empty)
-                Me.cboNavigator.DataSource = Me._bindingSource.List
+                For Each item As Object In Me._bindingSource.List
+                    Me.cboNavigator.Items.Add(If(String.IsNullOrEmpty(Me._displayMember), item, TypeDescriptor.GetProperties(item)(Me._displayMember).GetValue(item)))
+                Next
                 Me.SelectCurrent()
             Finally
                 Me._refreshing = False
@@ -231,7 +226,7 @@ Namespace ClinicServicesDataModule
         End Sub
 
         Private Sub SelectCurrent()
-            If Me.cboNavigator.DataSource IsNot Nothing AndAlso Me._bindingSource.Position < Me.cboNavigator.Items.Count Then Me.cboNavigator.SelectedIndex = Me._bindingSource.Position
+            If Me._bindingSource.Position < Me.cboNavigator.Items.Count Then Me.cboNavigator.SelectedIndex = Me._bindingSource.Position
         End Sub
 
 #End Region

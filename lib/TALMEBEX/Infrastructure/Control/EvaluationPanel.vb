@@ -471,7 +471,8 @@ Namespace Infrastructure.Control
                 Dim top As Integer = 3
                 For Each section As XElement In Me._questions.Root.Elements("section")
                     Dim name As String = section.@name
-                    If Me.SectionsToIgnore.Contains(name) OrElse (name <> Me._sectionName AndAlso Me._sectionName <> Summary) Then Continue For
+                    ' The named section shows; under the summary so do the others SectionsToIgnore does not name.
+                    If name <> Me._sectionName AndAlso (Me._sectionName <> Summary OrElse Me.SectionsToIgnore.Contains(name)) Then Continue For
                     If name <> Me._sectionName Then
                         Dim title As New Label With {.Text = name, .AutoSize = True, .Location = New Point(3, top + 6), .Font = New Font(Me.Font, FontStyle.Bold)}
                         Me.Controls.Add(title)
