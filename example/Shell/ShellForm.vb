@@ -47,7 +47,7 @@ Public Class ShellForm
     Public Sub New(<ServiceDependency()> ByVal rootWorkItem As WorkItem)
         _rootWorkItem = rootWorkItem
         Me.Text = "Clinic Services"
-        Me.ClientSize = New Size(820, 640)
+        Me.ClientSize = New Size(1000, 720)
         Dim menu As New MenuStrip()
         menu.Items.Add(New ToolStripMenuItem("&Nutrition Interview", Nothing, Sub() Me.Fire(EventTopicNames.NutritionInterview, EventArgs.Empty)))
         menu.Items.Add(New ToolStripMenuItem("&Save", Nothing, Sub() Me.Fire(EventTopicNames.Save, EventArgs.Empty)))

@@ -40,6 +40,8 @@ Public Class InterviewJobTests
             Application.DoEvents()
             Assert.True(ModuleHarness.Find(Of Panel)(screen, "PnlInfant").Visible)
             Assert.False(ModuleHarness.Find(Of Panel)(screen, "pnlPreg").Visible)
+            Assert.Equal("Dr. Omar Haddad", ModuleHarness.Find(Of TextBox)(screen, "txtHealthCareProvider").Text)
+            Assert.Equal("Dr. Helen Park", harness.Participant("Ana").cInterviewPregnantList(0).HealthCareProvider)
             Dim help As HelpProvider = DirectCast(GetType(Screen).GetProperty("hpHelp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(screen), HelpProvider)
             Assert.Contains("Infant_Interview", help.GetHelpKeyword(screen))
             Dim navigator As RecordNavigator = ModuleHarness.Find(Of RecordNavigator)(screen)

@@ -31,6 +31,12 @@ Namespace Infrastructure.Control
         End Sub
 
         Protected Overrides Sub OnParse(ByVal cevent As ConvertEventArgs)
+            ' Mono keeps a binding taken out of its control's DataBindings listening to the control:
+            ' such a binding writes back the value its data source already holds.
+            If Me.Control.DataBindings(Me.PropertyName) IsNot Me Then
+                cevent.Value = Me.StoredValue()
+                Return
+            End If
             MyBase.OnParse(cevent)
             Dim target As Type = If(Nullable.GetUnderlyingType(cevent.DesiredType), cevent.DesiredType)
             If cevent.Value Is DBNull.Value OrElse (target IsNot GetType(String) AndAlso String.IsNullOrWhiteSpace(Convert.ToString(cevent.Value))) Then
@@ -44,10 +50,14 @@ Namespace Infrastructure.Control
                     End If
                 Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is OverflowException
                     ' A text that is no value of the property's type leaves the property as it was.
-                    cevent.Value = Me.BindingManagerBase.GetItemProperties().Find(Me.BindingMemberInfo.BindingField, False).GetValue(Me.BindingManagerBase.Current)
+                    cevent.Value = Me.StoredValue()
                 End Try
             End If
         End Sub
+
+        Private Function StoredValue() As Object
+            Return Me.BindingManagerBase.GetItemProperties().Find(Me.BindingMemberInfo.BindingField, False).GetValue(Me.BindingManagerBase.Current)
+        End Function
 
 #End Region
 
