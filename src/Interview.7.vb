@@ -409,6 +409,8 @@ Partial Public Class Interview
             DisplayInfantBioMother()
             GetSmokeData()
         End If
+        ' The provider fields are bound to the current record itself, so they follow it here.
+        SetHealthCareProviders()
     End Sub
 
     Private Sub bsInterview_CurrentItemChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles bsInterview.CurrentItemChanged

@@ -49,6 +49,7 @@ Public Class InterviewJobTests
             ModuleHarness.Click(screen, ">")
             Assert.Equal(1, navigator.BindingSource.Position)
             Assert.True(navigator.NavigatorEditIsEnabled)
+            Assert.Same(navigator.BindingSource.Current, ModuleHarness.Find(Of TextBox)(screen, "txtHealthCareProvider").DataBindings(0).DataSource)
             ModuleHarness.Click(screen, "btnInfImmunization")
             Assert.NotNull(ModuleHarness.Find(Of YesNoType)(screen, "ShotRecordDiscussIn"))
         End Using
