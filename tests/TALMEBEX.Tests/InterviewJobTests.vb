@@ -82,6 +82,13 @@ Public Class InterviewJobTests
             ' 335 comes from the multifetal pregnancy, 342 and 345 are carried over.
             Assert.Equal({"335", "342", "345"}, added.cPregnantInterviewRiskList.Select(Function(r) r.PRC_ID.ToString().Substring(33).TrimStart("0"c)).OrderBy(Function(c) c))
             Assert.Equal("GERD", added.cPregnantInterviewRiskList.Single(Function(r) r.RiskList = "Risk342").RiskCd)
+            ' An infant past 11 months gets a child interview, shown with the child questions.
+            Dim picker As ComboBox = ModuleHarness.Find(Of PrimaryNavigator)(screen).Controls.OfType(Of ComboBox)().First()
+            picker.SelectedIndex = screen.Participants.FindIndex(Function(p) p.FirstName = "Noah")
+            Application.DoEvents()
+            ModuleHarness.Click(screen, "Add")
+            Assert.IsType(Of cInterviewChild)(ModuleHarness.Find(Of RecordNavigator)(screen).BindingSource.Current)
+            Assert.EndsWith("Child.xml", ModuleHarness.Find(Of EvaluationPanel)(screen).QuestionSource)
         End Using
     End Sub
 

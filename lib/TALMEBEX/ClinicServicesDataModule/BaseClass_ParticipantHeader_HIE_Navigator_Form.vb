@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports Microsoft.Practices.CompositeUI
 Imports Microsoft.Practices.CompositeUI.EventBroker
 Imports TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities
@@ -232,18 +233,19 @@ Namespace ClinicServicesDataModule
 #Region "Navigator actions"
 
         ''' <summary>
-        ''' Adds a record through the navigator's binding source (its AddingNew handler builds it)
-        ''' and moves to it.
+        ''' Adds a record through the navigator's binding source: its AddingNew handler builds the
+        ''' record, which joins the list (unless the handler put it there) and becomes current.
+        ''' AddingNew is raised here rather than through AddNew, which under Mono refuses a record
+        ''' of another type than the list's first one (a child interview after infant ones).
         ''' </summary>
         Protected Overridable Sub OnAddNewItemClick()
             Dim source As BindingSource = Me.baseNavigatorUserControl.BindingSource
             Me._enableValidate = True
-            source.AllowNew = True
-            Dim added As Object = source.AddNew()
-            Dim position As Integer = source.IndexOf(added)
-            ' Mono adds the AddingNew handler's object even when the handler has already added it.
-            If position < source.Count - 1 AndAlso source(source.Count - 1) Is added Then source.RemoveAt(source.Count - 1)
-            source.Position = position
+            Dim e As New AddingNewEventArgs()
+            GetType(BindingSource).GetMethod("OnAddingNew", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(source, New Object() {e})
+            If e.NewObject Is Nothing Then Return
+            If Not source.List.Contains(e.NewObject) Then source.List.Add(e.NewObject)
+            source.Position = source.IndexOf(e.NewObject)
         End Sub
 
         ''' <summary>

@@ -403,9 +403,15 @@ Namespace Infrastructure.Control
         End Sub
 
         ''' <summary>
-        ''' Shows the labels' values again.
+        ''' Shows the labels' values again. A record that names its question file (XMLFileName, as
+        ''' infant and child records do) is first shown with that file, from the current file's folder.
         ''' </summary>
         Public Sub RebindLabelData()
+            Dim file As String = If(Me._dataSource Is Nothing OrElse Me._dataSource.Current Is Nothing, Nothing, TryCast(ValueOf(Me._dataSource.Current, "XMLFileName"), String))
+            Dim folderEnd As Integer = If(Me._questionSource, String.Empty).LastIndexOfAny({"\"c, "/"c}) + 1
+            If Not String.IsNullOrEmpty(file) AndAlso folderEnd > 0 AndAlso Not Me._questionSource.Substring(folderEnd).Equals(file, StringComparison.OrdinalIgnoreCase) Then
+                Me.QuestionSource = Me._questionSource.Substring(0, folderEnd) & file
+            End If
             For Each pair As KeyValuePair(Of String, Label) In Me.Labels
                 pair.Value.Text = Me.LabelText(pair.Key)
             Next
@@ -556,7 +562,7 @@ Namespace Infrastructure.Control
             Dim caption As New Label With {.Text = text, .Location = New Point(3, top + 3),
                                            .Size = TextRenderer.MeasureText(text, Me.Font, New Size(AnswerLeft - 10, 0), TextFormatFlags.WordBreak)}
             caption.Width = AnswerLeft - 10
-            answer.Name = name
+            answer.Name = If(name, String.Empty)
             answer.Location = New Point(AnswerLeft, top)
             Me.Controls.Add(caption)
             Me.Controls.Add(answer)
