@@ -54,11 +54,17 @@ Public NotInheritable Class ModuleHarness
     Public Function Open(ByVal firstName As String) As Screen
         Me.Fire(EventTopicNames.NutritionInterview)
         Dim screen As Screen = Me.Workspace.Controls.OfType(Of Screen)().Last()
-        Dim picker As ComboBox = Find(Of PrimaryNavigator)(screen).Controls.OfType(Of ComboBox)().First()
-        picker.SelectedIndex = screen.Participants.FindIndex(Function(p) p.FirstName = firstName)
-        Application.DoEvents()
+        Pick(screen, firstName)
         Return screen
     End Function
+
+    ''' <summary>
+    ''' Picks the participant in the screen's header.
+    ''' </summary>
+    Public Shared Sub Pick(ByVal screen As Screen, ByVal firstName As String)
+        Find(Of PrimaryNavigator)(screen).Controls.OfType(Of ComboBox)().First().SelectedIndex = screen.Participants.FindIndex(Function(p) p.FirstName = firstName)
+        Application.DoEvents()
+    End Sub
 
     Public Shared Function Presenter(ByVal screen As Screen) As InterviewViewPresenter
         Return DirectCast(GetType(Screen).GetField("_presenter", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(screen), InterviewViewPresenter)
