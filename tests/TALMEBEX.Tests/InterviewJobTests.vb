@@ -50,6 +50,13 @@ Public Class InterviewJobTests
             Assert.Same(navigator.BindingSource.Current, ModuleHarness.Find(Of TextBox)(screen, "txtHealthCareProvider").DataBindings(0).DataSource)
             ModuleHarness.Click(screen, "btnInfImmunization")
             Assert.NotNull(ModuleHarness.Find(Of YesNoType)(screen, "ShotRecordDiscussIn"))
+            ' Another participant opens on the newest record, also after > and after Add.
+            ModuleHarness.Pick(screen, "Ana")
+            Assert.Same(harness.Participant("Ana").InterviewList(0), navigator.BindingSource.Current)
+            ModuleHarness.Pick(screen, "Lily")
+            ModuleHarness.Click(screen, "Add")
+            ModuleHarness.Pick(screen, "Maria")
+            Assert.Same(harness.Participant("Maria").InterviewList(0), navigator.BindingSource.Current)
         End Using
     End Sub
 

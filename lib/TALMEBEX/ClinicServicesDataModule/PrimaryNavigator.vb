@@ -44,6 +44,19 @@ Namespace ClinicServicesDataModule
 
 #End Region
 
+#Region "Methods"
+
+        ''' <summary>
+        ''' Before another participant is picked the child navigator goes back to its first record,
+        ''' so the new participant's records open on their newest one: Mono keeps the old position
+        ''' for the new list, and throws when it is past its end.
+        ''' </summary>
+        Private Sub ResetChild()
+            If Me._mychildNavigator IsNot Nothing Then Me._mychildNavigator.ResetCurrent()
+        End Sub
+
+#End Region
+
 #Region "Event Handlers"
 
         Private Sub OnChildNavigationChanged(ByVal sender As Object, ByVal e As EventArgs) Handles _mychildNavigator.EnableNavigationChanged
@@ -51,14 +64,17 @@ Namespace ClinicServicesDataModule
         End Sub
 
         Private Sub OnPick(ByVal sender As Object, ByVal e As EventArgs) Handles Me.NavigatorSelectedIndexChanged
+            Me.ResetChild()
             Me.BindingSource.Position = Me.SelectedPosition
         End Sub
 
         Private Sub OnMovePrevious(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MovePreviousItemClick
+            Me.ResetChild()
             Me.BindingSource.MovePrevious()
         End Sub
 
         Private Sub OnMoveNext(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MoveNextItemClick
+            Me.ResetChild()
             Me.BindingSource.MoveNext()
         End Sub
 
