@@ -57,6 +57,13 @@ Public Class InterviewJobTests
             ModuleHarness.Click(screen, "Add")
             ModuleHarness.Pick(screen, "Maria")
             Assert.Same(harness.Participant("Maria").InterviewList(0), navigator.BindingSource.Current)
+            ' Each of her records shows its own category's questions (breastfeeding, then pregnant),
+            ' read-only until Edit.
+            Assert.EndsWith("BFInterview.xml", ModuleHarness.Find(Of EvaluationPanel)(screen).QuestionSource)
+            ModuleHarness.Click(screen, ">")
+            Assert.True(ModuleHarness.Find(Of YesNoType)(screen, "MedicalConditionIn").ReadOnly)
+            ModuleHarness.Click(screen, "btnBfPreparation")
+            Assert.Same(harness.Participant("Maria").cInterviewPregnantList(0), ModuleHarness.Find(Of YesNoType)(screen, "BFPreviousIn").DataBindings(0).DataSource)
         End Using
     End Sub
 

@@ -44,6 +44,10 @@ Namespace Infrastructure.Control
         ''' again.
         ''' </summary>
         Private _reporting As Boolean
+        ''' <summary>
+        ''' Whether the answers may be changed; a section shown again keeps it.
+        ''' </summary>
+        Private _editable As Boolean = True
 
         Public Sub New(ByVal container As IContainer)
             If container IsNot Nothing Then container.Add(Me)
@@ -385,9 +389,10 @@ Namespace Infrastructure.Control
 
         ''' <summary>
         ''' Lets the answers of the panel be changed, or not; the combos and date pickers are enabled
-        ''' with it (a risk's code combo only while its box is ticked).
+        ''' with it (a risk's code combo only while its box is ticked). Sections shown later keep it.
         ''' </summary>
         Public Sub MakeReadonly(ByVal panel As EvaluationPanel, ByVal editable As Boolean)
+            panel._editable = editable
             For Each answer As Windows.Forms.Control In panel.Controls
                 If TypeOf answer Is TextBoxBase Then
                     CType(answer, TextBoxBase).ReadOnly = Not editable
@@ -403,15 +408,10 @@ Namespace Infrastructure.Control
         End Sub
 
         ''' <summary>
-        ''' Shows the labels' values again. A record that names its question file (XMLFileName, as
-        ''' infant and child records do) is first shown with that file, from the current file's folder.
+        ''' Shows the labels' values again, with the question file the record names.
         ''' </summary>
         Public Sub RebindLabelData()
-            Dim file As String = If(Me._dataSource Is Nothing OrElse Me._dataSource.Current Is Nothing, Nothing, TryCast(ValueOf(Me._dataSource.Current, "XMLFileName"), String))
-            Dim folderEnd As Integer = If(Me._questionSource, String.Empty).LastIndexOfAny({"\"c, "/"c}) + 1
-            If Not String.IsNullOrEmpty(file) AndAlso folderEnd > 0 AndAlso Not Me._questionSource.Substring(folderEnd).Equals(file, StringComparison.OrdinalIgnoreCase) Then
-                Me.QuestionSource = Me._questionSource.Substring(0, folderEnd) & file
-            End If
+            Me.FollowRecordFile()
             For Each pair As KeyValuePair(Of String, Label) In Me.Labels
                 pair.Value.Text = Me.LabelText(pair.Key)
             Next
@@ -449,8 +449,20 @@ Namespace Infrastructure.Control
 #Region "Building"
 
         Private Sub OnCurrentChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-            If Me._dataSource.Current IsNot Me._builtFor Then Me.BuildSection()
+            If Me._dataSource.Current IsNot Me._builtFor AndAlso Not Me.FollowRecordFile() Then Me.BuildSection()
         End Sub
+
+        ''' <summary>
+        ''' A record that names its question file (XMLFileName) is shown with that file, from the
+        ''' current file's folder. True when that loaded another file.
+        ''' </summary>
+        Private Function FollowRecordFile() As Boolean
+            Dim file As String = If(Me._dataSource Is Nothing OrElse Me._dataSource.Current Is Nothing, Nothing, TryCast(ValueOf(Me._dataSource.Current, "XMLFileName"), String))
+            Dim folderEnd As Integer = If(Me._questionSource, String.Empty).LastIndexOfAny({"\"c, "/"c}) + 1
+            If String.IsNullOrEmpty(file) OrElse folderEnd = 0 OrElse Me._questionSource.Substring(folderEnd).Equals(file, StringComparison.OrdinalIgnoreCase) Then Return False
+            Me.QuestionSource = Me._questionSource.Substring(0, folderEnd) & file
+            Return True
+        End Function
 
         ''' <summary>
         ''' Shows the section for the current interview again and fills the registries from it.
@@ -489,6 +501,7 @@ Namespace Infrastructure.Control
                     Next
                 Next
             End If
+            If Not Me._editable Then Me.MakeReadonly(Me, False)
             Me.ResumeLayout()
             Me._quiet = False
             If build Then RaiseEvent PrintSectionLabel(Me, New EventArgs(Of String)(Me._sectionName))

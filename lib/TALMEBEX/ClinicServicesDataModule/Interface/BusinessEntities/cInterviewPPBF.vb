@@ -21,6 +21,19 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
 
 #End Region
 
+#Region "Screen values"
+
+        ''' <summary>
+        ''' The question file the screen shows the record with.
+        ''' </summary>
+        Public ReadOnly Property XMLFileName As String
+            Get
+                Return If(Me.Category = "N", "NonBFInterview.xml", "BFInterview.xml")
+            End Get
+        End Property
+
+#End Region
+
 #Region "Answers"
 
         Public Property FirstPregnancyIn As Boolean?

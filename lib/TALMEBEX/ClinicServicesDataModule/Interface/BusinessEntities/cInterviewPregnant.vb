@@ -20,6 +20,15 @@ Namespace ClinicServicesDataModule.Interface.BusinessEntities
 
 #End Region
 
+#Region "Screen values"
+
+        ''' <summary>
+        ''' The question file the screen shows the record with.
+        ''' </summary>
+        Public ReadOnly Property XMLFileName As String = "Pregnancy.xml"
+
+#End Region
+
 #Region "Answers"
 
         Public Property PrenatalCareBeganIn As Boolean?
