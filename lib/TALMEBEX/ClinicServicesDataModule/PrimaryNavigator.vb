@@ -47,12 +47,15 @@ Namespace ClinicServicesDataModule
 #Region "Methods"
 
         ''' <summary>
-        ''' Before another participant is picked the child navigator goes back to its first record,
-        ''' so the new participant's records open on their newest one: Mono keeps the old position
-        ''' for the new list, and throws when it is past its end.
+        ''' Picks the participant at the position, if it is another one in the list. The child
+        ''' navigator first goes back to its first record, so the new participant's records open on
+        ''' their newest one: Mono keeps the old position for the new list, and throws when it is
+        ''' past its end.
         ''' </summary>
-        Private Sub ResetChild()
+        Private Sub MoveTo(ByVal position As Integer)
+            If position < 0 OrElse position >= Me.BindingSource.Count OrElse position = Me.BindingSource.Position Then Return
             If Me._mychildNavigator IsNot Nothing Then Me._mychildNavigator.ResetCurrent()
+            Me.BindingSource.Position = position
         End Sub
 
 #End Region
@@ -64,18 +67,15 @@ Namespace ClinicServicesDataModule
         End Sub
 
         Private Sub OnPick(ByVal sender As Object, ByVal e As EventArgs) Handles Me.NavigatorSelectedIndexChanged
-            Me.ResetChild()
-            Me.BindingSource.Position = Me.SelectedPosition
+            Me.MoveTo(Me.SelectedPosition)
         End Sub
 
         Private Sub OnMovePrevious(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MovePreviousItemClick
-            Me.ResetChild()
-            Me.BindingSource.MovePrevious()
+            Me.MoveTo(Me.BindingSource.Position - 1)
         End Sub
 
         Private Sub OnMoveNext(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MoveNextItemClick
-            Me.ResetChild()
-            Me.BindingSource.MoveNext()
+            Me.MoveTo(Me.BindingSource.Position + 1)
         End Sub
 
 #End Region
