@@ -474,9 +474,8 @@ Partial Public Class Interview
         ' disabled, so moving away from the summary stays possible.
         Call EnableButtons()
 
-        ' Assumes an interview is current; on an empty list Position is -1.
-        Dim _currentItem As InterviewEvaluation = CType(Me.bsInterview(bsInterview.Position), InterviewEvaluation)
-        If CType(_currentItem, cWICBusinessObject).isNew Then
+        Dim _currentItem As InterviewEvaluation = CType(Me.bsInterview.Current, InterviewEvaluation)
+        If _currentItem IsNot Nothing AndAlso CType(_currentItem, cWICBusinessObject).isNew Then
             Call MakeReadOnly(True)
 
         End If

@@ -197,7 +197,7 @@ Partial Public Class Interview
             ' section.
             If tval = btnHealthMedical.Tag Then
                 sectioncode = "HLMD"
-            ElseIf tval = btnHealthMedical.Tag Then
+            ElseIf tval = btnNutPractices.Tag Then
                 sectioncode = "NUTP"
             ElseIf tval = btnLifeStyle.Tag Then
                 sectioncode = "LIFE"
@@ -417,7 +417,7 @@ Partial Public Class Interview
                     Dim reasonisbfterm As Boolean = False
                     Dim pregpart As cPregnancy = Nothing
                     Dim momid As Guid
-                    If inf.CategoryType.Equals("N") Then
+                    If inf.CategoryType.IsEqual("N") Then
                         If Not String.IsNullOrEmpty(reasoncode) AndAlso reasoncode.Equals("TERM") Then
                             reasonisbfterm = True
                             If CurrentParticipant.MomPart_ID.HasValue Then

@@ -376,6 +376,9 @@ Namespace Handlers
                                         Else
                                             cmbBox.Enabled = False
                                             infant.BFTermRsnCd = String.Empty
+                                            If cmbBox.DataBindings.Count > 0 Then
+                                                cmbBox.DataBindings.Item(0).ReadValue()
+                                            End If
                                         End If
                                     End If
                                 End If
@@ -602,9 +605,8 @@ Namespace Handlers
         Public Sub AddRemoveRisk(ByVal riskSelected As Boolean, ByVal interview As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.InterviewEvaluation, ByVal riskId As Guid, ByRef interviewRisk As Object, ByVal cBox As ToggleCheckBox, ByVal participant As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cParticipant, ByVal presenter As InterviewViewPresenter, ByVal pnlMain As EvaluationPanel) Implements IHandleParticipantType.AddRemoveRisk
             If riskSelected Then
                 Dim interviewInfant = DirectCast(interview, cInterviewInfant)
-                ' When the risk list is empty, the deleted list is not searched, and a new risk
-                ' record is created for riskId.
-                If interviewInfant.cInfantInterviewRiskList.Count > 0 Then
+                ' When both lists are empty, a new risk record is created for riskId.
+                If interviewInfant.cInfantInterviewRiskList.Count > 0 OrElse interviewInfant.cInfantInterviewRiskDeletedList.Count > 0 Then
                     ' A risk that was unselected earlier is moved back from the deleted list as
                     ' the same object, so no second record for that PRC_ID is created.
                     Dim deletedRisk As cInfantInterviewRisk = interviewInfant.cInfantInterviewRiskDeletedList.FirstOrDefault(Function(risk) risk.PRC_ID.Equals(riskId))

@@ -124,6 +124,9 @@ Namespace Handlers
                                             ppbfInterview.PreviousPregnancyNr = Nothing
                                             ppbfInterview.PreviousLiveBirthNr = Nothing
                                             ppbfInterview.Pregnancy20WeekNr = Nothing
+                                            If txtBox.DataBindings.Count > 0 Then
+                                                txtBox.DataBindings(0).ReadValue()
+                                            End If
                                         Else
                                             txtBox.Enabled = True
                                         End If
@@ -188,9 +191,8 @@ Namespace Handlers
                     End If
                 End If
 
-                ' When the risk list is empty, the deleted list is not searched and a new risk
-                ' object is always created.
-                If ppbfInterview.cPPBFInterviewRiskList.Count > 0 Then
+                ' When both lists are empty, a new risk object is created.
+                If ppbfInterview.cPPBFInterviewRiskList.Count > 0 OrElse ppbfInterview.cPPBFInterviewRiskDeletedList.Count > 0 Then
                     ' A risk removed earlier is moved back rather than recreated. This keeps it
                     ' from sitting in both lists and reuses the same object.
                     Dim deletedRisk = ppbfInterview.cPPBFInterviewRiskDeletedList.FirstOrDefault(Function(risk) risk.PRC_ID.Equals(riskId))

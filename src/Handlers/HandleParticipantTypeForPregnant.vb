@@ -141,6 +141,9 @@ Namespace Handlers
                                                         pregInterview.PreviousLiveBirthNr = Nothing
                                                         pregInterview.Pregnancy20WeekNr = Nothing
                                                         pregInterview.LastPregnancyEndDt = Nothing
+                                                        If txtChControl.DataBindings.Count > 0 Then
+                                                            txtChControl.DataBindings.Item(0).ReadValue()
+                                                        End If
                                                     Else
                                                         txtChControl.Enabled = True
                                                     End If
@@ -163,6 +166,9 @@ Namespace Handlers
                                             Else
                                                 If pregInterview.FirstPregnancyIn Then
                                                     datePkr.Enabled = False
+                                                    If datePkr.DataBindings.Count > 0 Then
+                                                        datePkr.DataBindings.Item(0).ReadValue()
+                                                    End If
                                                 Else
                                                     datePkr.Enabled = True
                                                 End If
@@ -208,6 +214,9 @@ Namespace Handlers
                                                     Else
                                                         txtChControl.Enabled = False
                                                         pregInterview.BFMonthNr = Nothing
+                                                        If txtChControl.DataBindings.Count > 0 Then
+                                                            txtChControl.DataBindings.Item(0).ReadValue()
+                                                        End If
                                                     End If
 
                                                 End If
@@ -234,6 +243,9 @@ Namespace Handlers
                                                     Else
                                                         combo.Enabled = False
                                                         pregInterview.BFTermReasonCd = String.Empty
+                                                        If combo.DataBindings.Count > 0 Then
+                                                            combo.DataBindings.Item(0).ReadValue()
+                                                        End If
                                                     End If
                                                 End If
                                             End If
@@ -331,9 +343,8 @@ Namespace Handlers
                     End If
                 End If
 
-                ' When the active list is empty, the deleted list is not searched, so a new record
-                ' is created even if a removed one exists.
-                If pregInterview.cPregnantInterviewRiskList.Count > 0 Then
+                ' When both lists are empty, a new record is created.
+                If pregInterview.cPregnantInterviewRiskList.Count > 0 OrElse pregInterview.cPregnantInterviewRiskDeletedList.Count > 0 Then
                     ' A record found in the deleted list is moved back rather than recreated.
                     ' Ticking, unticking and ticking again therefore ends with that single record
                     ' active and none left in the deleted list.

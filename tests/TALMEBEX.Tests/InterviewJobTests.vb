@@ -109,12 +109,26 @@ Public Class InterviewJobTests
             ModuleHarness.Click(screen, ">")
             ModuleHarness.Click(screen, "Edit")
             Dim pregnant As cInterviewPregnant = harness.Participant("Maria").cInterviewPregnantList(0)
+            pregnant.FirstPregnancyIn = False
             pregnant.PreviousPregnancyNr = 2
+            pregnant.LastPregnancyEndDt = New Date(2024, 3, 10)
             ModuleHarness.Click(screen, "btnHealthMedical")
             ModuleHarness.Find(Of YesNoType)(screen, "FirstPregnancyIn").NullableValue = True
             Application.DoEvents()
             Assert.False(ModuleHarness.Find(Of TextBox)(screen, "PreviousPregnancyNr").Enabled)
             Assert.Null(pregnant.PreviousPregnancyNr)
+            ' The cleared answers are no longer shown.
+            Assert.Equal("", ModuleHarness.Find(Of TextBox)(screen, "PreviousPregnancyNr").Text)
+            Assert.Null(ModuleHarness.Find(Of WICDateTimePicker)(screen, "LastPregnancyEndDt").NullableValue)
+            ModuleHarness.Click(screen, "btnBfPreparation")
+            ModuleHarness.Find(Of YesNoType)(screen, "BFPreviousIn").NullableValue = True
+            ModuleHarness.Find(Of TextBox)(screen, "BFMonthNr").Text = "6"
+            ModuleHarness.Find(Of WICComboBox)(screen, "BFTermReasonCd").NullableValue = "WORK"
+            ModuleHarness.Find(Of YesNoType)(screen, "BFPreviousIn").NullableValue = False
+            Application.DoEvents()
+            Assert.Null(pregnant.BFMonthNr)
+            Assert.Equal("", ModuleHarness.Find(Of TextBox)(screen, "BFMonthNr").Text)
+            Assert.Null(ModuleHarness.Find(Of WICComboBox)(screen, "BFTermReasonCd").NullableValue)
             ModuleHarness.Click(screen, "btnLifeStyle")
             ModuleHarness.Find(Of TextBox)(screen, "DrinksPerWeekNowNr").Text = "5"
             Application.DoEvents()
@@ -127,6 +141,8 @@ Public Class InterviewJobTests
     <Fact>
     Public Sub TickingTheMultifetalRiskMarksThePregnancy()
         Using harness As New ModuleHarness()
+            ' Her latest record holds no risk, so the new one starts without any.
+            DirectCast(harness.Participant("Maria").InterviewList(0), cInterviewPPBF).cPPBFInterviewRiskList.Clear()
             Dim screen As Screen = harness.Open("Maria")
             ModuleHarness.Click(screen, "Add")
             ModuleHarness.Click(screen, "btnbfHealthMedical")
@@ -137,7 +153,24 @@ Public Class InterviewJobTests
             Assert.Equal({"Interview: The pregnancy is now marked as multifetal."}, shown)
             Dim maria As cParticipant = harness.Participant("Maria")
             Assert.True(maria.LatestPregnancyRecord.MultifetalIn)
-            Assert.Contains(maria.cInterviewPPBFList.Single(Function(i) i.isNew).cPPBFInterviewRiskList, Function(r) r.PRC_ID = CType(risk335.Tag, Guid))
+            Dim added As cInterviewPPBF = maria.cInterviewPPBFList.Single(Function(i) i.isNew)
+            Assert.Contains(added.cPPBFInterviewRiskList, Function(r) r.PRC_ID = CType(risk335.Tag, Guid))
+            ' Unticked and ticked again, the only risk is one record again.
+            ModuleHarness.Answer(DialogResult.OK, Sub() risk335.Checked = False)
+            ModuleHarness.Answer(DialogResult.OK, Sub() risk335.Checked = True)
+            Assert.Single(added.cPPBFInterviewRiskList)
+            Assert.Empty(added.cPPBFInterviewRiskDeletedList)
+            DirectCast(harness.Participant("Lily").InterviewList(0), cInterviewInfant).cInfantInterviewRiskList.Clear()
+            ModuleHarness.Pick(screen, "Lily")
+            ModuleHarness.Click(screen, "Add")
+            ModuleHarness.Click(screen, "btnInfHealthMedical")
+            Dim infant As cInterviewInfant = harness.Participant("Lily").cInterviewInfantList.Single(Function(i) i.isNew)
+            Dim risk342 As ToggleCheckBox = ModuleHarness.Find(Of EvaluationPanel)(screen).RiskCheckBoxes.Values.SelectMany(Function(l) l).First(Function(b) b.Text.StartsWith("342"))
+            risk342.Checked = True
+            risk342.Checked = False
+            risk342.Checked = True
+            Assert.Single(infant.cInfantInterviewRiskList)
+            Assert.Empty(infant.cInfantInterviewRiskDeletedList)
         End Using
     End Sub
 
@@ -155,6 +188,18 @@ Public Class InterviewJobTests
             Dim maria As cParticipant = harness.Participant("Maria")
             Assert.Equal("T", maria.cParticipantStatusList(0).StatusCd)
             Assert.True(maria.cCertificationTerminationList(0).isNew)
+        End Using
+        ' A record without breastfeeding answers has no category yet: choosing an action asks nothing.
+        Using harness As New ModuleHarness()
+            Dim older As cInterviewInfant = harness.Participant("Lily").InterviewList(1)
+            older.CategoryType = Nothing
+            older.BFActionCd = Nothing
+            Dim screen As Screen = harness.Open("Lily")
+            ModuleHarness.Click(screen, ">")
+            ModuleHarness.Click(screen, "Edit")
+            ModuleHarness.Click(screen, "btnInfNutPractice")
+            Assert.Empty(ModuleHarness.Answer(DialogResult.Yes, Sub() ModuleHarness.Find(Of WICComboBox)(screen, "BFActionCd").NullableValue = "TERM"))
+            Assert.Equal("TERM", older.BFActionCd)
         End Using
     End Sub
 
