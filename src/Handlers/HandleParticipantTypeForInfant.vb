@@ -584,11 +584,11 @@ Namespace Handlers
         Public Sub SetDefaultValuesOnEdit(ByVal interview As TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.InterviewEvaluation) Implements IHandleParticipantType.SetDefaultValuesOnEdit
             ' The interview must be a non-null cInterviewInfant. Another type throws
             ' InvalidCastException, and Nothing fails at DefaultValues.
-            Dim _interfant = DirectCast(interview, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInterviewInfant)
+            Dim infant = DirectCast(interview, TALMEBEX.ClinicServicesDataModule.Interface.BusinessEntities.cInterviewInfant)
             ' Defaults are applied only once. When DefaultValues already holds entries, repeated
             ' edits leave them as they are.
-            If _interfant.DefaultValues.Count <= 0 Then
-                _interfant.SetDefaultValuesOnEdit()
+            If infant.DefaultValues.Count <= 0 Then
+                infant.SetDefaultValuesOnEdit()
             End If
         End Sub
 
@@ -617,17 +617,17 @@ Namespace Handlers
                     Else
                         ' If the risk is already in the list, nothing is added and the ByRef
                         ' interviewRisk keeps the caller's value.
-                        Dim interviewRisk1 = interviewInfant.cInfantInterviewRiskList.FirstOrDefault(Function(risk) risk.PRC_ID.Equals(riskId))
-                        If interviewRisk1 Is Nothing Then
-                            Dim cInterviewRisk As New cInfantInterviewRisk(True, interviewInfant.ID, riskId)
-                            interviewInfant.cInfantInterviewRiskList.Add(cInterviewRisk)
-                            interviewRisk = cInterviewRisk
+                        Dim existingRisk = interviewInfant.cInfantInterviewRiskList.FirstOrDefault(Function(risk) risk.PRC_ID.Equals(riskId))
+                        If existingRisk Is Nothing Then
+                            Dim newRisk As New cInfantInterviewRisk(True, interviewInfant.ID, riskId)
+                            interviewInfant.cInfantInterviewRiskList.Add(newRisk)
+                            interviewRisk = newRisk
                         End If
                     End If
                 Else
-                    Dim cInterviewRisk As New cInfantInterviewRisk(True, interviewInfant.ID, riskId)
-                    interviewInfant.cInfantInterviewRiskList.Add(cInterviewRisk)
-                    interviewRisk = cInterviewRisk
+                    Dim newRisk As New cInfantInterviewRisk(True, interviewInfant.ID, riskId)
+                    interviewInfant.cInfantInterviewRiskList.Add(newRisk)
+                    interviewRisk = newRisk
                 End If
                 'DE6404: Need  to Set medicalConditionIn flag to true if 381,353 risks are Selected
                 If cBox.Text.Contains("381") OrElse cBox.Text.Contains("353") Then

@@ -18,9 +18,9 @@ Namespace Handlers
         Public Sub SetDefaultValuesOnEdit(ByVal interview As InterviewEvaluation) Implements IHandleParticipantType.SetDefaultValuesOnEdit
             ' DefaultValues is filled only once. A non-empty collection means the defaults were
             ' already captured, so entering edit mode again does not overwrite them.
-            Dim pPBFInterview = DirectCast(interview, cInterviewPPBF)
-            If pPBFInterview.DefaultValues.Count <= 0 Then
-                pPBFInterview.SetDefaultValuesOnEdit()
+            Dim ppbfInterview = DirectCast(interview, cInterviewPPBF)
+            If ppbfInterview.DefaultValues.Count <= 0 Then
+                ppbfInterview.SetDefaultValuesOnEdit()
             End If
         End Sub
 
@@ -34,7 +34,7 @@ Namespace Handlers
 
             ' DirectCast throws if the interview is some other type. A Nothing interview passes
             ' through, and the check below then skips all the work.
-            Dim ppbfInterview As cInterviewPPBF = (DirectCast(interview, cInterviewPPBF))
+            Dim ppbfInterview As cInterviewPPBF = DirectCast(interview, cInterviewPPBF)
             If ppbfInterview IsNot Nothing Then
 
                 'Disable Medical Condition controls if Medical Condition = false

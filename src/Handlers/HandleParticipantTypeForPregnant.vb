@@ -28,19 +28,19 @@ Namespace Handlers
             Dim pregInterview As cInterviewPregnant = CType(interview, cInterviewPregnant)
             If Not pregInterview Is Nothing Then
                 If pregInterview.CheckIfChanged Then
-                    ' flag turns true when a checked risk box's Tag matches the first Guid listed
-                    ' under "335". Only that first entry is compared, and both loops stop at the
-                    ' first match.
-                    Dim flag As Boolean = False
+                    ' multifetalRiskChecked turns true when a checked risk box's Tag matches the first
+                    ' Guid listed under "335". Only that first entry is compared, and both loops stop
+                    ' at the first match.
+                    Dim multifetalRiskChecked As Boolean = False
                     For Each ID As Guid In pnlMain.RiskCheckBoxes.Keys
                         Dim ChBoxList As List(Of ToggleCheckBox) = pnlMain.RiskCheckBoxes.Item(ID)
                         For Each chbox As ToggleCheckBox In ChBoxList
                             If risks("335").Count > 0 AndAlso chbox.Tag.ToString.Equals((risks("335")(0)).ToString) AndAlso chbox.Checked = True Then
-                                flag = True
+                                multifetalRiskChecked = True
                                 Exit For
                             End If
                         Next
-                        If flag Then Exit For
+                        If multifetalRiskChecked Then Exit For
                     Next
 
                     ' BabyNr is enabled only while that "335" risk box is checked.
@@ -48,7 +48,7 @@ Namespace Handlers
                         Dim txtBox As List(Of TextBox) = pnlMain.TextBoxes.Item(nr)
                         For Each nrChControl As TextBox In txtBox
                             If nrChControl.Name.Equals("BabyNr") Then
-                                If flag Then
+                                If multifetalRiskChecked Then
                                     nrChControl.Enabled = True
                                     Exit For
                                 Else
@@ -74,14 +74,14 @@ Namespace Handlers
                     ' passes (False, False), yes passes (True, True) and no passes (False, True).
                     ' The binding is re-read only when an answer exists.
                     For Each nr As String In pnlMain.YesNoControls.Keys
-                        Dim txtBox As YesNoType = pnlMain.YesNoControls.Item(nr)
-                        If txtBox.Name IsNot Nothing Or txtBox.Name.Equals(String.Empty) Then
-                            If txtBox.Name.Equals("MedicalConditionIn") Then
+                        Dim yesNoControl As YesNoType = pnlMain.YesNoControls.Item(nr)
+                        If yesNoControl.Name IsNot Nothing Or yesNoControl.Name.Equals(String.Empty) Then
+                            If yesNoControl.Name.Equals("MedicalConditionIn") Then
                                 If pregInterview.MedicalConditionIn Is Nothing Then
                                     pnlMain.DisableMedicalConditionControls(False, False)
                                 Else
-                                    If txtBox.DataBindings.Count > 0 Then
-                                        txtBox.DataBindings.Item(0).ReadValue()
+                                    If yesNoControl.DataBindings.Count > 0 Then
+                                        yesNoControl.DataBindings.Item(0).ReadValue()
                                     End If
                                     If pregInterview.MedicalConditionIn Then
                                         pnlMain.DisableMedicalConditionControls(True, True)
@@ -94,8 +94,8 @@ Namespace Handlers
                         End If
                         ' CareAfter13WeekIn applies only when PrenatalCareBeganIn is yes.
                         ' Unanswered or no clears the value and disables its control.
-                        If txtBox.Name IsNot Nothing Or txtBox.Name.Equals(String.Empty) Then
-                            If txtBox.Name.Equals("PrenatalCareBeganIn") Then
+                        If yesNoControl.Name IsNot Nothing Or yesNoControl.Name.Equals(String.Empty) Then
+                            If yesNoControl.Name.Equals("PrenatalCareBeganIn") Then
                                 If pregInterview.PrenatalCareBeganIn Is Nothing Then
                                     pregInterview.CareAfter13WeekIn = Nothing
                                     pnlMain.DisableCareAfter13WeekIn(False)
@@ -115,9 +115,9 @@ Namespace Handlers
                     ' Unanswered or yes disables PreviousPregnancyNr, PreviousLiveBirthNr and
                     ' Pregnancy20WeekNr, and clears those three plus LastPregnancyEndDt.
                     For Each nr As String In pnlMain.YesNoControls.Keys
-                        Dim txtBox As YesNoType = pnlMain.YesNoControls.Item(nr)
-                        If txtBox.Name IsNot Nothing Or txtBox.Name.Equals(String.Empty) Then
-                            If txtBox.Name.Equals("FirstPregnancyIn") Then
+                        Dim yesNoControl As YesNoType = pnlMain.YesNoControls.Item(nr)
+                        If yesNoControl.Name IsNot Nothing Or yesNoControl.Name.Equals(String.Empty) Then
+                            If yesNoControl.Name.Equals("FirstPregnancyIn") Then
                                 For Each nr2 As String In pnlMain.TextBoxes.Keys
                                     Dim txtCtrl As List(Of TextBox) = pnlMain.TextBoxes.Item(nr2)
                                     For Each txtChControl As TextBox In txtCtrl
@@ -194,9 +194,9 @@ Namespace Handlers
                     ' BFMonthNr and BFTermReasonCd apply only when BFPreviousIn is yes. Unanswered
                     ' or no disables both and clears their values.
                     For Each nr As String In pnlMain.YesNoControls.Keys
-                        Dim txtBox As YesNoType = pnlMain.YesNoControls.Item(nr)
-                        If txtBox.Name IsNot Nothing Or txtBox.Name.Equals(String.Empty) Then
-                            If txtBox.Name.Equals("BFPreviousIn") Then
+                        Dim yesNoControl As YesNoType = pnlMain.YesNoControls.Item(nr)
+                        If yesNoControl.Name IsNot Nothing Or yesNoControl.Name.Equals(String.Empty) Then
+                            If yesNoControl.Name.Equals("BFPreviousIn") Then
                                 For Each nr2 As String In pnlMain.TextBoxes.Keys
                                     Dim txtCtrl As List(Of TextBox) = pnlMain.TextBoxes.Item(nr2)
                                     For Each txtChControl As TextBox In txtCtrl
