@@ -152,11 +152,11 @@ Public Class InterviewViewPresenter
     Private Sub GatherSystemParameters()
         ' Passing True to Services.Get makes a missing service an error instead of returning
         ' Nothing.
-        Dim temp As SystemParameterController.Interface.Services.ISystemParameterService = _
+        Dim parameterService As SystemParameterController.Interface.Services.ISystemParameterService = _
             WorkItem.Services.Get(Of SystemParameterController.Interface.Services.ISystemParameterService)(True)
 
         ' Kept for GetLatestDate.
-        _futureDateParm = temp.GetSystemParameter("ClinicServices.FutureTerminationDays")
+        _futureDateParm = parameterService.GetSystemParameter("ClinicServices.FutureTerminationDays")
     End Sub
 
     ''' <summary>
@@ -305,10 +305,10 @@ Public Class InterviewViewPresenter
     Public ReadOnly Property InterviewStarterPromts(ByVal parttype As String, ByVal sectioncode As String) As String
         Get
             Dim interviewstarterpromt As String = String.Empty
-            Dim interviewstarterlist As InterviewStarterController.Interface.BusinessEntities.cInterviewStarter
-            interviewstarterlist = _interviewService.GetInterviewStarter(parttype, sectioncode)
-            If Not interviewstarterlist Is Nothing Then
-                interviewstarterpromt = interviewstarterlist.StarterText
+            Dim interviewStarter As InterviewStarterController.Interface.BusinessEntities.cInterviewStarter
+            interviewStarter = _interviewService.GetInterviewStarter(parttype, sectioncode)
+            If Not interviewStarter Is Nothing Then
+                interviewstarterpromt = interviewStarter.StarterText
             End If
             Return interviewstarterpromt
         End Get
@@ -1061,7 +1061,7 @@ Public Class InterviewViewPresenter
     ''' <returns>If the save is successful</returns>
     ''' <remarks></remarks>
     Protected Overrides Function Save() As Boolean
-        Dim flag As Boolean = True
+        Dim saved As Boolean = True
 
         View.SetFocus()
         ' Save goes ahead only when the text from the most recent Validate call is empty.
@@ -1071,7 +1071,7 @@ Public Class InterviewViewPresenter
         If _strErrormsg Is Nothing OrElse _strErrormsg.Length <= 0 Then
             ' The current interview ID is read before saving because the view is rebound to it
             ' afterwards. Guid.Empty means there is nothing to rebind.
-            Dim olddeletedId As Guid = View.CurrentinterviewId()
+            Dim currentInterviewId As Guid = View.CurrentinterviewId()
 
             'Set the interview deleted to true if the interview was deleted in the view
             View.SetValidate()
@@ -1092,17 +1092,17 @@ Public Class InterviewViewPresenter
             AssignPreviousActualDeliveryDateForMom()
 
             'Bind some objects on the view after updating
-            If Not olddeletedId.Equals(Guid.Empty) Then
-                View.BindData(olddeletedId)
+            If Not currentInterviewId.Equals(Guid.Empty) Then
+                View.BindData(currentInterviewId)
             End If
         Else
             ' A blocked save shows the collected text and returns False, so nothing is written
             ' and EndSave receives False.
             MessageBox.Show(_strErrormsg.ToString(), "Information", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            flag = False
+            saved = False
         End If
 
-        Return flag
+        Return saved
     End Function
 
     Protected Overrides Sub PrepareToClose()
@@ -1294,7 +1294,7 @@ Public Class InterviewViewPresenter
     ''' birth on 29 February gives 28 February of the next year.
     ''' </summary>
     Public Function CreateChildInterview(ByVal infantname As String, ByVal birthdate As Date) As Boolean
-        Dim oneyearolddate As String = CStr(birthdate.AddYears(1).ToShortDateString())
+        Dim oneyearolddate As String = birthdate.AddYears(1).ToShortDateString()
 
         Dim messg As String = "Infant " & infantname & " turns 1 year old on " & oneyearolddate & ".  "
         Dim serviceError As ErrorMessageController.Interface.Services.IErrorMessageService = WorkItem.Services.Get(Of ErrorMessageController.Interface.Services.IErrorMessageService)(True)
@@ -1350,7 +1350,7 @@ Public Class InterviewViewPresenter
         ' Returns False only when a message of type 16 is collected, but every message is
         ' still shown. _strErrormsg is reset below, so Save reflects only the most recent
         ' validation.
-        Dim flag As Boolean = True
+        Dim isValid As Boolean = True
         'Initialize a string builder obejct
         _strErrormsg = New StringBuilder()
         Dim serviceError As ErrorMessageController.Interface.Services.IErrorMessageService = WorkItem.Services.Get(Of ErrorMessageController.Interface.Services.IErrorMessageService)()
@@ -1527,7 +1527,7 @@ Public Class InterviewViewPresenter
             End If
 
             ' All of these messages go into the text that blocks Save, whatever their type.
-            ' Any of them therefore stops Save even when the returned flag stays True.
+            ' Any of them therefore stops Save even when the returned value stays True.
             If tpStartPanelList.Count > 0 Then
                 For Each tpStartPanel As Tuple(Of Integer, String()) In tpStartPanelList
                     Dim errorMessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(tpStartPanel.Item1)
@@ -1554,17 +1554,17 @@ Public Class InterviewViewPresenter
         ' BMIs are recalculated on every validation and cleared when either input is missing,
         ' so an old value cannot outlive a removed height or weight.
         If infant.MomHeightInches.HasValue AndAlso infant.MomCurrentWeightLBS.HasValue Then
-            infant.BioMotherCurrentBmi = infant.CalculateBMI(CType(infant.MomHeightInches.Value, Decimal), CType(infant.MomCurrentWeightLBS.Value, Decimal))
+            infant.BioMotherCurrentBmi = infant.CalculateBMI(infant.MomHeightInches.Value, infant.MomCurrentWeightLBS.Value)
         Else
             infant.BioMotherCurrentBmi = Nothing
         End If
         If infant.DadHeightInches.HasValue AndAlso infant.DadWeightLBS.HasValue Then
-            infant.BioFatherCurrentBmi = infant.CalculateBMI(CType(infant.DadHeightInches.Value, Decimal), CType(infant.DadWeightLBS.Value, Decimal))
+            infant.BioFatherCurrentBmi = infant.CalculateBMI(infant.DadHeightInches.Value, infant.DadWeightLBS.Value)
         Else
             infant.BioFatherCurrentBmi = Nothing
         End If
         If infant.MomHeightInches.HasValue AndAlso infant.MomPrePregWeightLBS.HasValue Then
-            infant.PrepregnancyBmi = infant.CalculateBMI(CType(infant.MomHeightInches.Value, Decimal), CType(infant.MomPrePregWeightLBS.Value, Decimal))
+            infant.PrepregnancyBmi = infant.CalculateBMI(infant.MomHeightInches.Value, infant.MomPrePregWeightLBS.Value)
         Else
             infant.PrepregnancyBmi = Nothing
         End If
@@ -1605,7 +1605,7 @@ Public Class InterviewViewPresenter
                 ' shots with 1 and would be up to date with 2. These 4414 reminders go to the
                 ' list only and do not block Save.
                 If participant.AgeInMonths >= DTapCompletionAge1 AndAlso participant.AgeInMonths < DTapCompletionAge2 Then
-                    If infant.DTapNrValue.Value = CByte("0") Then
+                    If infant.DTapNrValue.Value = 0 Then
                         View.BindDtaPtext("Needs additional shots")
                         Dim errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(4414)
                         errormessage.PublicErrorDc = String.Format(errormessage.PublicErrorDc, "DTaP Immunizations")
@@ -1615,7 +1615,7 @@ Public Class InterviewViewPresenter
                     End If
                 Else
                     If participant.AgeInMonths >= DTapCompletionAge2 AndAlso participant.AgeInMonths < DTapCompletionAge3 Then
-                        If infant.DTapNrValue.Value = CByte("0") OrElse infant.DTapNrValue.Value = CByte("1") Then
+                        If infant.DTapNrValue.Value = 0 OrElse infant.DTapNrValue.Value = 1 Then
                             View.BindDtaPtext("Needs additional shots")
                             Dim errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(4414)
                             errormessage.PublicErrorDc = String.Format(errormessage.PublicErrorDc, "DTaP Immunizations")
@@ -1625,7 +1625,7 @@ Public Class InterviewViewPresenter
                         End If
                     Else
                         If participant.AgeInMonths >= DTapCompletionAge3 AndAlso participant.AgeInMonths < DTapCompletionAge4 Then
-                            If infant.DTapNrValue.Value = CByte("0") OrElse infant.DTapNrValue.Value = CByte("1") OrElse infant.DTapNrValue.Value = CByte("2") Then
+                            If infant.DTapNrValue.Value = 0 OrElse infant.DTapNrValue.Value = 1 OrElse infant.DTapNrValue.Value = 2 Then
                                 View.BindDtaPtext("Needs additional shots")
                                 Dim errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(4414)
                                 errormessage.PublicErrorDc = String.Format(errormessage.PublicErrorDc, "DTaP Immunizations")
@@ -1637,7 +1637,7 @@ Public Class InterviewViewPresenter
                             ' From the fourth completion age, only a count of exactly 4 is up
                             ' to date; a count equal to DTapTotal was already handled above.
                             If participant.AgeInMonths >= DTapCompletionAge4 Then
-                                If infant.DTapNrValue.Value = CByte("4") Then
+                                If infant.DTapNrValue.Value = 4 Then
                                     View.BindDtaPtext("Up to Date")
                                 Else
                                     View.BindDtaPtext("Needs additional shots")
@@ -1689,12 +1689,12 @@ Public Class InterviewViewPresenter
         ' Only type 16 messages make the result False.
         For Each errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage In errorMessageList
             If errormessage.MessageBoxType.Value = 16 Then
-                flag = False
+                isValid = False
             End If
         Next
         ' DisplayErrorMessages receives every collected message, not only the blocking ones.
         DisplayErrorMessages(errorMessageList)
-        Return flag
+        Return isValid
     End Function
 
     ''' <summary>
@@ -1731,7 +1731,7 @@ Public Class InterviewViewPresenter
     ''' </summary>
     Public ReadOnly Property InfantBirthDate(ByVal part As ClinicServicesDataModule.Interface.BusinessEntities.cParticipant) As Date
         Get
-            Dim returndate As Date = [DateAndTime].DateAdd(DateInterval.Year, -1, [DateAndTime].Today)
+            Dim returndate As Date = DateAdd(DateInterval.Year, -1, Today)
             If Not part.MostRecentPregnancy Is Nothing Then
                 If part.MostRecentPregnancy.ActualDeliveryDt.HasValue Then
                     returndate = part.MostRecentPregnancy.ActualDeliveryDt.Value.DateTime
@@ -1756,7 +1756,7 @@ Public Class InterviewViewPresenter
                                     ByVal riskcheckbox As Dictionary(Of String, String)) As Boolean
         ' Same shape as ValidateInfant but with no section header. _strErrormsg is reset, so
         ' Save reflects only this run.
-        Dim flag As Boolean = True
+        Dim isValid As Boolean = True
         'Initialize a string builder obejct
         _strErrormsg = New StringBuilder()
         Dim serviceError As ErrorMessageController.Interface.Services.IErrorMessageService = WorkItem.Services.Get(Of ErrorMessageController.Interface.Services.IErrorMessageService)()
@@ -1785,12 +1785,12 @@ Public Class InterviewViewPresenter
 
 
         If Not child.MomHeightInches Is Nothing AndAlso Not child.MomCurrentWeightLBS Is Nothing Then
-            child.BioMotherCurrentBmi = child.CalculateBMI(CType(child.MomHeightInches.Value, Decimal), CType(child.MomCurrentWeightLBS.Value, Decimal))
+            child.BioMotherCurrentBmi = child.CalculateBMI(child.MomHeightInches.Value, child.MomCurrentWeightLBS.Value)
         Else
             child.BioMotherCurrentBmi = Nothing
         End If
         If Not child.DadHeightInches Is Nothing AndAlso Not child.DadWeightLBS Is Nothing Then
-            child.BioFatherCurrentBmi = child.CalculateBMI(CType(child.DadHeightInches.Value, Decimal), CType(child.DadWeightLBS.Value, Decimal))
+            child.BioFatherCurrentBmi = child.CalculateBMI(child.DadHeightInches.Value, child.DadWeightLBS.Value)
         Else
             child.BioFatherCurrentBmi = Nothing
         End If
@@ -1892,7 +1892,7 @@ Public Class InterviewViewPresenter
                 View.BindDtaPtext("Series is Complete")
             Else
                 If participant.AgeInMonths >= DTapCompletionAge1 AndAlso participant.AgeInMonths < DTapCompletionAge2 Then
-                    If child.DTapNrValue.Value = CByte("0") Then
+                    If child.DTapNrValue.Value = 0 Then
                         View.BindDtaPtext("Needs additional shots")
                         Dim errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(4414)
                         errormessage.PublicErrorDc = String.Format(errormessage.PublicErrorDc, "DTaP Immunizations")
@@ -1902,7 +1902,7 @@ Public Class InterviewViewPresenter
                     End If
                 Else
                     If participant.AgeInMonths >= DTapCompletionAge2 AndAlso participant.AgeInMonths < DTapCompletionAge3 Then
-                        If child.DTapNrValue.Value = CByte("0") OrElse child.DTapNrValue.Value = CByte("1") Then
+                        If child.DTapNrValue.Value = 0 OrElse child.DTapNrValue.Value = 1 Then
                             View.BindDtaPtext("Needs additional shots")
                             Dim errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(4414)
                             errormessage.PublicErrorDc = String.Format(errormessage.PublicErrorDc, "DTaP Immunizations")
@@ -1912,7 +1912,7 @@ Public Class InterviewViewPresenter
                         End If
                     Else
                         If participant.AgeInMonths >= DTapCompletionAge3 AndAlso participant.AgeInMonths < DTapCompletionAge4 Then
-                            If child.DTapNrValue.Value = CByte("0") OrElse child.DTapNrValue.Value = CByte("1") OrElse child.DTapNrValue.Value = CByte("2") Then
+                            If child.DTapNrValue.Value = 0 OrElse child.DTapNrValue.Value = 1 OrElse child.DTapNrValue.Value = 2 Then
                                 View.BindDtaPtext("Needs additional shots")
                                 Dim errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage = serviceError.GetErrorMessage(4414)
                                 errormessage.PublicErrorDc = String.Format(errormessage.PublicErrorDc, "DTaP Immunizations")
@@ -1922,7 +1922,7 @@ Public Class InterviewViewPresenter
                             End If
                         Else
                             If participant.AgeInMonths >= DTapCompletionAge4 Then
-                                If child.DTapNrValue.Value = CByte("4") Then
+                                If child.DTapNrValue.Value = 4 Then
                                     View.BindDtaPtext("Up to Date")
                                 Else
                                     View.BindDtaPtext("Needs additional shots")
@@ -1968,11 +1968,11 @@ Public Class InterviewViewPresenter
 
         For Each errormessage As ErrorMessageController.Interface.BusinessEntities.cErrorMessage In errorMessageList
             If errormessage.MessageBoxType.Value = 16 Then
-                flag = False
+                isValid = False
             End If
         Next
         DisplayErrorMessages(errorMessageList)
-        Return flag
+        Return isValid
     End Function
 
     ''' <summary>
@@ -2191,8 +2191,8 @@ Public Class InterviewViewPresenter
         DisplayErrorMessages(errorMessageList)
     End Sub
     Public Function GetBFPCName(ByVal BFPCId As Guid) As String
-        Dim bpfcName As BFPCController.Interface.BusinessEntities.cBFPC = _BFPCservice.GetBFPC(BFPCId)
-        Return (bpfcName.FirstLastName)
+        Dim bfpc As BFPCController.Interface.BusinessEntities.cBFPC = _BFPCservice.GetBFPC(BFPCId)
+        Return bfpc.FirstLastName
     End Function
 
     ''' <summary>
