@@ -31,7 +31,6 @@ Partial Public Class Interview
     End Sub
 
 	Private Sub ChangeSetSecurity()
-		Dim current As ClinicServicesDataModule.Interface.BusinessEntities.InterviewEvaluation = DirectCast(Me.bsInterview.Current, ClinicServicesDataModule.Interface.BusinessEntities.InterviewEvaluation)
 		' Navigator editing is switched off while the first record in the list is selected.
 		If Me.bsInterview.Position = 0 Then Me.baseNavigatorUserControl.NavigatorEditIsEnabled = False
 	End Sub
@@ -59,7 +58,6 @@ Partial Public Class Interview
 
     Private Function CurrentAnthroRecord() As ClinicServicesDataModule.Interface.BusinessEntities.cAnthro
         Dim mompartid As Guid = Guid.Empty
-        Dim anthros As New Infrastructure.Interface.BusinessEntities.ClientList(Of ClinicServicesDataModule.Interface.BusinessEntities.cAnthro)
         Dim anthro As ClinicServicesDataModule.Interface.BusinessEntities.cAnthro = Nothing
         ' Returns Nothing when no participant is loaded or no current participant has the mom's
         ' ID. Without a MomPart_ID the search key stays Guid.Empty.
@@ -80,7 +78,6 @@ Partial Public Class Interview
 
     Private Function CurrentPregnancyRecord() As ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy
         Dim mompartid As Guid = Guid.Empty
-        Dim preg As New Infrastructure.Interface.BusinessEntities.ClientList(Of ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy)
         Dim pregnancy As ClinicServicesDataModule.Interface.BusinessEntities.cPregnancy = Nothing
         ' Same lookup as CurrentAnthroRecord, but it returns the latest pregnancy record.
         If Not CurrentParticipant Is Nothing Then

@@ -143,8 +143,8 @@ Partial Public Class Interview
             If Not positioninterview Is Nothing Then
                 Select Case positioninterview.Category
                     Case "I"
-                        Dim ccurrentinfertseinterview As cInterviewInfant = CType(positioninterview, cInterviewInfant)
-                        If Not ccurrentinfertseinterview Is Nothing Then
+                        Dim infantInterview As cInterviewInfant = CType(positioninterview, cInterviewInfant)
+                        If Not infantInterview Is Nothing Then
                             If Not biomotherpregnancy Is Nothing Then
                                 If biomotherpregnancy.PrepregnancyWtLB.HasValue Then
                                     ' Convert.ToInt32 rounds to the nearest whole number, with
@@ -222,33 +222,33 @@ Partial Public Class Interview
             Dim ChildInterviewAvailable As cInterviewChild = .CurrentInterviewChild
 
             Dim latestinterview As InterviewEvaluation = Nothing
-            ' checkvad starts at DateTimeOffset.MinValue, so the first interview found always
-            ' wins. On equal RecordedDt the later check wins, in this order: pregnant, PPBF,
+            ' latestRecordedDt starts at DateTimeOffset.MinValue, so the first interview found
+            ' always wins. On equal RecordedDt the later check wins, in this order: pregnant, PPBF,
             ' child, infant. With no interviews, latestinterview stays Nothing.
-            Dim checkvad As DateTimeOffset
+            Dim latestRecordedDt As DateTimeOffset
             If Not pregnantInterviewAvailable Is Nothing Then
                 latestinterview = pregnantInterviewAvailable
-                checkvad = pregnantInterviewAvailable.RecordedDt
+                latestRecordedDt = pregnantInterviewAvailable.RecordedDt
             End If
 
             If Not PPBFInterviewAvailable Is Nothing Then
-                If PPBFInterviewAvailable.RecordedDt >= checkvad Then
+                If PPBFInterviewAvailable.RecordedDt >= latestRecordedDt Then
                     latestinterview = PPBFInterviewAvailable
-                    checkvad = PPBFInterviewAvailable.RecordedDt
+                    latestRecordedDt = PPBFInterviewAvailable.RecordedDt
 
                 End If
 
             End If
             If Not ChildInterviewAvailable Is Nothing Then
-                If ChildInterviewAvailable.RecordedDt >= checkvad Then
+                If ChildInterviewAvailable.RecordedDt >= latestRecordedDt Then
                     latestinterview = ChildInterviewAvailable
-                    checkvad = ChildInterviewAvailable.RecordedDt
+                    latestRecordedDt = ChildInterviewAvailable.RecordedDt
                 End If
             End If
             If Not InfantInterviewAvailable Is Nothing Then
-                If InfantInterviewAvailable.RecordedDt >= checkvad Then
+                If InfantInterviewAvailable.RecordedDt >= latestRecordedDt Then
                     latestinterview = InfantInterviewAvailable
-                    checkvad = InfantInterviewAvailable.RecordedDt
+                    latestRecordedDt = InfantInterviewAvailable.RecordedDt
                 End If
             End If
 
@@ -303,7 +303,7 @@ Partial Public Class Interview
                     ' and any other value gives a child interview for this infant participant.
                     Dim newinterviewtype As Byte = _presenter.DetermineInterviewType11MonthOld(checkingdate, CurrentParticipant)
                     Select Case newinterviewtype
-                        Case Is = 0
+                        Case 0
                             interviewinfant = _presenter.CreateInfant(.ID, checkingdate)
                             Dim previousinfantInterview As InterviewEvaluation = .GetLatestInterviewForInfant(checkingdate)
                             If Not previousinfantInterview Is Nothing Then
@@ -321,7 +321,7 @@ Partial Public Class Interview
                             End If
                             blninfant = True
                             blnchild = False
-                        Case Is = 1
+                        Case 1
                             interviewinfant = _presenter.CreateInfant(.ID, checkingdate)
                             Dim previousinfantInterview As InterviewEvaluation = .GetLatestInterviewForInfant(checkingdate)
                             If Not previousinfantInterview Is Nothing Then
@@ -356,21 +356,21 @@ Partial Public Class Interview
                             blnchild = True
                     End Select
                 Case "C"
-                    Dim interviewChild1 As cInterviewChild = _presenter.CreateChild(.ID)
+                    Dim childInterview As cInterviewChild = _presenter.CreateChild(.ID)
                     ' Child participants look up the previous interview by the new record's
                     ' RecordedDt, not by today's date.
-                    Dim PreviousInterview1 = .GetLatestInterviewForInfant(interviewChild1.RecordedDt.DateTime)
-                    If Not PreviousInterview1 Is Nothing Then
-                        If TypeOf PreviousInterview1 Is cInterviewInfant Then
-                            interviewChild1 = _presenter.CopyInfantToChild(interviewChild1, CType(PreviousInterview1, cInterviewInfant).cInfantInterviewRiskList, CType(PreviousInterview1, cInterviewInfant))
+                    Dim PreviousInterview = .GetLatestInterviewForInfant(childInterview.RecordedDt.DateTime)
+                    If Not PreviousInterview Is Nothing Then
+                        If TypeOf PreviousInterview Is cInterviewInfant Then
+                            childInterview = _presenter.CopyInfantToChild(childInterview, CType(PreviousInterview, cInterviewInfant).cInfantInterviewRiskList, CType(PreviousInterview, cInterviewInfant))
                         Else
-                            interviewChild1 = _presenter.CopyChildToChild(interviewChild1, CType(PreviousInterview1, cInterviewChild).cChildInterviewRiskList, CType(PreviousInterview1, cInterviewChild))
+                            childInterview = _presenter.CopyChildToChild(childInterview, CType(PreviousInterview, cInterviewChild).cChildInterviewRiskList, CType(PreviousInterview, cInterviewChild))
                         End If
                     End If
-                    e.NewObject = interviewChild1
-                    .cInterviewChildList.Add(interviewChild1)
+                    e.NewObject = childInterview
+                    .cInterviewChildList.Add(childInterview)
                     If bsInterview.Count = 0 Then
-                        bsInterview.Add(interviewChild1)
+                        bsInterview.Add(childInterview)
                     End If
                     blninfant = False
                     blnchild = True
@@ -404,7 +404,6 @@ Partial Public Class Interview
                 DisableRiskControl()
             End If
 
-            Dim CurrentAnthro As cAnthro = CurrentAnthroRecord()
             pnlMain.CurrentHeightandWeight = String.Empty
             DisplayInfantBioMother()
             GetSmokeData()
@@ -544,7 +543,7 @@ Partial Public Class Interview
 
             CallSecurity()
         End If
-        If CType(bsParticipant.Position, Integer) >= 0 AndAlso Not CurrentParticipant Is Nothing Then
+        If bsParticipant.Position >= 0 AndAlso Not CurrentParticipant Is Nothing Then
             ' The consent question names the current participant, so it is rebuilt on each
             ' participant change.
             lblHealthPermission.Text = String.Format("Do you give WIC permission to share {0}'s WIC information with this health care provider?", CurrentParticipant.FirstName)

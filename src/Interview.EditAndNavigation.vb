@@ -136,7 +136,7 @@ Partial Public Class Interview
                         Dim pc As cInterviewChild = pe
                         ' The child record must get the breastfeeding panel state before
                         ' ValidateChild runs.
-                        If _presenter IsNot Nothing Then : pc.BreastFeedingPanelActive = _presenter.IsBreastfeedingPanelActive : End If
+                        If _presenter IsNot Nothing Then pc.BreastFeedingPanelActive = _presenter.IsBreastfeedingPanelActive
                         lblBFDescriptionData.DataBindings(0).ReadValue()
                         If Me.DataBindings.Count > 0 Then
                             Me.DataBindings("Last4BFDecriptions").ReadValue()
@@ -290,8 +290,8 @@ Partial Public Class Interview
     Public Sub DisableBFPCIntrestIn()
         Dim bfpc As Boolean
         bfpc = _presenter.GetBFPCChecked()
-        Dim obj As New HandleBFPC
-        obj.DisableBFPCInterest(bfpc, pnlMain)
+        Dim bfpcHandler As New HandleBFPC
+        bfpcHandler.DisableBFPCInterest(bfpc, pnlMain)
     End Sub
 
 
@@ -336,8 +336,9 @@ Partial Public Class Interview
         ' checkbox.
         If txtHealthCareProvider.Enabled = True Then
             txtHealthCareProvider.Focus()
-            Exit Sub
-        Else : chkNoHCP.Focus() : Exit Sub : End If
+        Else
+            chkNoHCP.Focus()
+        End If
 
     End Sub
 
@@ -521,7 +522,7 @@ Partial Public Class Interview
                     End If
                 End If
                 ' A new record under validation gets its section button disabled.
-                If CType(ie, cWICBusinessObject).isNew AndAlso _validate Then
+                If ie.isNew AndAlso _validate Then
                     btnbfBreastfeedingSupport.Enabled = False
                 End If
             ElseIf ie.Category.Equals("P") Then
@@ -544,7 +545,7 @@ Partial Public Class Interview
                         CreateStarterText(btnHealthMedical.Tag)
                     End If
                 End If
-                If CType(ie, cWICBusinessObject).isNew AndAlso _validate Then
+                If ie.isNew AndAlso _validate Then
                     btnHealthMedical.Enabled = False
                 End If
 
@@ -568,7 +569,7 @@ Partial Public Class Interview
                         CreateStarterText(btnHealthMedical.Tag)
                     End If
                 End If
-                If CType(ie, cWICBusinessObject).isNew AndAlso _validate Then
+                If ie.isNew AndAlso _validate Then
                     btnNbfHealthMedical.Enabled = False
                 End If
 
@@ -593,7 +594,7 @@ Partial Public Class Interview
                         CreateStarterText(btnNutPractices.Tag)
                     End If
                 End If
-                If CType(ie, cWICBusinessObject).isNew AndAlso _validate Then
+                If ie.isNew AndAlso _validate Then
                     btnInfNutPractice.Enabled = False
                 End If
                 ' Infant and child records recompute parent BMI each time they are displayed.
@@ -622,7 +623,7 @@ Partial Public Class Interview
                     End If
                 End If
 
-                If CType(ie, cWICBusinessObject).isNew AndAlso _validate Then
+                If ie.isNew AndAlso _validate Then
                     btnchildHealthMedical.Enabled = False
                 End If
                 RebindData()

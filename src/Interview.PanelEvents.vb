@@ -42,23 +42,23 @@ Partial Public Class Interview
         ' direction clears the fields that belong to the other category, so stale answers are not
         ' validated under the new one.
         If _presenter.GetChangeBFInfo = True Then
-            Dim infpart As cInterviewInfant = CType(pnlMain.DataSource.Current, InterviewEvaluation)
-            If infpart IsNot Nothing Then
+            Dim infantInterview As cInterviewInfant = CType(pnlMain.DataSource.Current, InterviewEvaluation)
+            If infantInterview IsNot Nothing Then
                 ' Any category other than N, including none at all, is switched to N.
-                If infpart.CategoryType IsNot Nothing AndAlso infpart.CategoryType.IsEqual("N") Then
-                    infpart.CategoryType = "B".AssignCode
-                    infpart.BFActionCd = String.Empty
-                    infpart.BFTermWeekNr = Nothing
-                    infpart.BFTermRsnCd = String.Empty
-                    infpart.OtherFormulaWeekNrSup = Nothing
-                    infpart.OtherIntroducedWeekNrSup = Nothing
+                If infantInterview.CategoryType IsNot Nothing AndAlso infantInterview.CategoryType.IsEqual("N") Then
+                    infantInterview.CategoryType = "B".AssignCode
+                    infantInterview.BFActionCd = String.Empty
+                    infantInterview.BFTermWeekNr = Nothing
+                    infantInterview.BFTermRsnCd = String.Empty
+                    infantInterview.OtherFormulaWeekNrSup = Nothing
+                    infantInterview.OtherIntroducedWeekNrSup = Nothing
                 Else
-                    infpart.CategoryType = "N".AssignCode
-                    infpart.BFActionCd = String.Empty
-                    infpart.BreastMilkOtherCd = Nothing
-                    infpart.OtherFormulaWeekNrSup = Nothing
-                    infpart.OtherIntroducedWeekNrSup = Nothing
-                    infpart.NutritionPracticesTextbox2 = String.Empty
+                    infantInterview.CategoryType = "N".AssignCode
+                    infantInterview.BFActionCd = String.Empty
+                    infantInterview.BreastMilkOtherCd = Nothing
+                    infantInterview.OtherFormulaWeekNrSup = Nothing
+                    infantInterview.OtherIntroducedWeekNrSup = Nothing
+                    infantInterview.NutritionPracticesTextbox2 = String.Empty
                 End If
             End If
             ' The nutrition practices section is reopened so its starter prompt and header follow
@@ -188,8 +188,7 @@ Partial Public Class Interview
     Private Sub CreateStarterText(ByVal textval As String)
         If bsInterview.List.Count > 0 Then
             txtFocus.Focus()
-            Dim i As Integer = bsInterview.Position
-            Dim evaluation As InterviewEvaluation = CType(bsInterview.List.Item(i), InterviewEvaluation)
+            Dim evaluation As InterviewEvaluation = CType(bsInterview.List.Item(bsInterview.Position), InterviewEvaluation)
             sectioncode = String.Empty
             Dim tval As String = textval.Trim
             ' Tags are compared with the trimmed text, and the first match wins. With no match,
@@ -234,7 +233,7 @@ Partial Public Class Interview
                         Dim criteria As New Hashtable
                         criteria.Add("ID", item.Prog_ID)
                         criteria.Add("NutritionIn", True)
-                        pt = CType(pplist.FindFirstInTheList(criteria), cProgramType)
+                        pt = pplist.FindFirstInTheList(criteria)
                         If pt IsNot Nothing Then
                             ' Only programs with status "A" that match an entry with NutritionIn
                             ' set are listed.
@@ -415,7 +414,7 @@ Partial Public Class Interview
                     Dim inf As cInterviewInfant = eval
                     Dim breastfeedingstopped As Boolean = True
                     Dim reasonisbfterm As Boolean = False
-                    Dim pregpart As cPregnancy = Nothing
+                    Dim momPregnancy As cPregnancy = Nothing
                     Dim momid As Guid
                     If inf.CategoryType.IsEqual("N") Then
                         If Not String.IsNullOrEmpty(reasoncode) AndAlso reasoncode.Equals("TERM") Then
@@ -436,19 +435,19 @@ Partial Public Class Interview
                                 If par.IsInfant Then
                                     If Not par.ID.Equals(inf.Part_ID) Then
                                         If par.MomPart_ID.Equals(momid) Then
-                                            Dim infinterval As InterviewEvaluation = par.GetLatestInterviewForInfant(Date.Now)
-                                            If infinterval IsNot Nothing Then
+                                            Dim siblingInterview As InterviewEvaluation = par.GetLatestInterviewForInfant(Date.Now)
+                                            If siblingInterview IsNot Nothing Then
                                                 ' The latest interview for an infant record may be a
                                                 ' child interview, so both types are read for
                                                 ' BFActionCd.
-                                                If TypeOf infinterval Is cInterviewChild Then
-                                                    Dim inc As cInterviewChild = CType(infinterval, cInterviewChild)
+                                                If TypeOf siblingInterview Is cInterviewChild Then
+                                                    Dim inc As cInterviewChild = CType(siblingInterview, cInterviewChild)
                                                     If inc.BFActionCd.Equals("TERM") OrElse inc.BFActionCd.Equals("NEVR") Then
                                                     Else
                                                         breastfeedingstopped = False
                                                     End If
                                                 Else
-                                                    Dim infc As cInterviewInfant = CType(infinterval, cInterviewInfant)
+                                                    Dim infc As cInterviewInfant = CType(siblingInterview, cInterviewInfant)
                                                     If infc.BFActionCd.Equals("TERM") OrElse infc.BFActionCd.Equals("NEVR") Then
                                                     Else
                                                         breastfeedingstopped = False
@@ -475,16 +474,16 @@ Partial Public Class Interview
                             Dim part As cParticipant = _presenter.Data.CurrentParticipants.FindFirstInTheList(pa)
                             If part IsNot Nothing Then
                                 If part.IsBreastfeeding Then
-                                    pregpart = part.LatestPregnancyRecord
-                                    If pregpart IsNot Nothing Then
-                                        If pregpart.ActualDeliveryDt.HasValue Then
+                                    momPregnancy = part.LatestPregnancyRecord
+                                    If momPregnancy IsNot Nothing Then
+                                        If momPregnancy.ActualDeliveryDt.HasValue Then
                                             ' The mom is terminated only when breastfeeding ended
                                             ' six or more months after the actual delivery.
                                             ' AddMonths keeps the day of the month, so a delivery
                                             ' on day 15 passes this test from day 15 six months
                                             ' later. A delivery on day 31 passes it from the last
                                             ' day of a 30-day target month.
-                                            If Date.Now.Date >= pregpart.ActualDeliveryDt.Value.AddMonths(6).Date Then
+                                            If Date.Now.Date >= momPregnancy.ActualDeliveryDt.Value.AddMonths(6).Date Then
                                                 If part.IsActiveStatus Then
                                                     ' An active mom gets a termination record tied to
                                                     ' her latest certification plus a "T" status. A

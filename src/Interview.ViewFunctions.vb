@@ -123,11 +123,11 @@ Partial Public Class Interview
     Public ReadOnly Property Currentinterview() As InterviewEvaluation
         Get
 
-            Dim t As InterviewEvaluation = Nothing
+            Dim item As InterviewEvaluation = Nothing
             If Me.bsInterview IsNot Nothing AndAlso Me.bsInterview.Current IsNot Nothing Then
-                t = CType(Me.bsInterview.Current, InterviewEvaluation)
+                item = CType(Me.bsInterview.Current, InterviewEvaluation)
             End If
-            Return t
+            Return item
 
 
         End Get
@@ -474,8 +474,8 @@ Partial Public Class Interview
         ' disabled, so moving away from the summary stays possible.
         Call EnableButtons()
 
-        Dim _currentItem As InterviewEvaluation = CType(Me.bsInterview.Current, InterviewEvaluation)
-        If _currentItem IsNot Nothing AndAlso CType(_currentItem, cWICBusinessObject).isNew Then
+        Dim currentItem As InterviewEvaluation = CType(Me.bsInterview.Current, InterviewEvaluation)
+        If currentItem IsNot Nothing AndAlso currentItem.isNew Then
             Call MakeReadOnly(True)
 
         End If
